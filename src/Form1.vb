@@ -26,7 +26,7 @@ Public Class Form1
     Dim TotalCompressedRGBBytes As Integer
     Dim MaxAllowedBytes As Integer
 
-    Private WithEvents SmartTouchCOMPort As SerialPort
+    Private WithEvents SmartTouchCOMPort As PolledSerialPort
 
 #If SMARTTOUCH = 1 Then
     Dim DisplayName As String = "Smart"
@@ -181,7 +181,7 @@ Public Class Form1
         Threading.Thread.Sleep(750)
 
         'Setup Smart Touch COM Port for Download
-        Me.SmartTouchCOMPort = New System.IO.Ports.SerialPort(DisplayCOMPort, 57600, System.IO.Ports.Parity.None, 8, System.IO.Ports.StopBits.One)
+        Me.SmartTouchCOMPort = New PolledSerialPort(DisplayCOMPort, 57600, System.IO.Ports.Parity.None, 8, System.IO.Ports.StopBits.One)
 
         'Open Smart Touch COM Port
         SmartTouchCOMPort.Open()
