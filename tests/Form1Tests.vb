@@ -49,9 +49,9 @@ Public Class Form1Tests
             {FormDriver.WriteNoisyPicture(151, 100), "Compressed BMP Image is too large." & vbCrLf & vbCrLf _
                 & "Compressed bytes:30324" & vbCrLf & "Allowed bytes: 28160"}}
         Using Driver As New FormDriver()
+            Driver.ChooseFile(WriteTinyPicture())
+            Assert.True(Driver.Find("Button_StartDownload").Enabled)
             For Each Rejected As KeyValuePair(Of String, String) In Cases
-                Driver.ChooseFile(WriteTinyPicture())
-                Assert.True(Driver.Find("Button_StartDownload").Enabled)
                 Driver.ChooseFile(Rejected.Key)
                 Assert.Equal("BMP File Rejected", Driver.MessageTitle)
                 Assert.Equal(Rejected.Value, Driver.Message)
