@@ -183,8 +183,13 @@ Public Class Form1
         'Setup Smart Touch COM Port for Download
         Me.SmartTouchCOMPort = New PolledSerialPort(DisplayCOMPort, 57600, System.IO.Ports.Parity.None, 8, System.IO.Ports.StopBits.One)
 
-        'Open Smart Touch COM Port
-        SmartTouchCOMPort.Open()
+        'Open Smart Touch COM Port, which fails when another program holds it or the cable was unplugged
+        Try
+            SmartTouchCOMPort.Open()
+        Catch ex As Exception
+            ErrorMessage = "Communication to " & DisplayName & "Touch Could Not Be Opened: " & ex.Message
+            GoTo Error_Messaging
+        End Try
 
         'Empty the buffer of the SerialPort object
         SmartTouchCOMPort.DiscardInBuffer()

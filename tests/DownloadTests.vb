@@ -25,11 +25,15 @@ Public Class Cable
         Assert.StartsWith("Display ready", Display.StandardOutput.ReadLine())
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Display.Kill()
+    ''' <summary>Pulls the cable out. socat, killed, leaves its links behind, leading nowhere.</summary>
+    Public Sub Unplug()
         Pair.Kill()
         Pair.WaitForExit()
-        'socat, killed, leaves its links behind
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Display.Kill()
+        If Not Pair.HasExited Then Unplug()
         File.Delete("/dev/ttyUSB0")
         File.Delete(DisplayEnd)
     End Sub
@@ -81,6 +85,16 @@ Public Class DownloadTests
             End Using
             Assert.Equal("Graphics Size Error Received from EasyTouch", Driver.Message)
             Assert.Equal("Graphics Size Error Received from EasyTouch", Driver.Find("TextBox_Status").Text)
+            Assert.Equal("Failed", Driver.Find("Label_DownloadStatus").Text)
+            Assert.True(Driver.Find("Button_StartDownload").Enabled)
+
+            'Found in the registry, but pulled out, so its port no longer opens
+            Using Pulled As New Cable("new")
+                Pulled.Unplug()
+                Driver.Press("Button_StartDownload")
+            End Using
+            Assert.StartsWith("Communication to EasyTouch Could Not Be Opened: ", Driver.Message)
+            Assert.Equal(Driver.Message, Driver.Find("TextBox_Status").Text)
             Assert.Equal("Failed", Driver.Find("Label_DownloadStatus").Text)
             Assert.True(Driver.Find("Button_StartDownload").Enabled)
         End Using
