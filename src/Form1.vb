@@ -67,7 +67,7 @@ Public Class Form1
 
         Dim index As Integer
         Dim ErrorMessage As String = ""
-        Dim TimeOut As Integer
+        Dim TimeOut As Date
         Dim TxBuf(0 To 2) As Byte
         Dim DisplayCOMPort As String
         Dim DisplayCOMPortFoundFlag As Boolean
@@ -141,10 +141,14 @@ Public Class Form1
 
                         'Add value of parameters key "PortName" to list
                         COMPortList.Add(ParamsKey.GetValue("PortName").ToString)
+                        ParamsKey.Close()
+                        DeviceKey.Close()
 
                     Next
+                    DriverKey.Close()
                 End If
             Next
+            Driver.Close()
 
             'Check if SerialPort Names are really available
             For Each TmpDisplayCOMPort As String In SerialPort.GetPortNames()
@@ -167,6 +171,7 @@ Public Class Form1
             Label_DownloadStatus.ForeColor = Color.White
             MsgBox("Cannot find " & DisplayName & "Touch USB Download Cable", MsgBoxStyle.Critical, "USB Cable Not Plugged In")
             Button_StartDownload.Enabled = True
+            TestBitMap.Dispose()
             Exit Sub
         End If
 
@@ -213,11 +218,10 @@ Public Class Form1
 
         'Wait 750 milliseconds, thread sleep before performing delay in code
         Threading.Thread.Sleep(750)
-        ' DateAndTime.Timer counts seconds since midnight and ToInt32 rounds, so the wait lasts
-        ' between 4.5 and 5.5 seconds. The loop spins on the UI thread while DataReceived, raised
-        ' on another thread, sets SmartTouchDataReceived.
-        TimeOut = Convert.ToInt32(DateAndTime.Timer) + 5
-        While SmartTouchDataReceived = False And (DateAndTime.Timer < TimeOut)
+        ' The wait lasts 5 seconds by the UTC clock, so midnight cannot stretch it. The loop spins
+        ' on the UI thread while DataReceived, raised on another thread, sets SmartTouchDataReceived.
+        TimeOut = Date.UtcNow.AddSeconds(5)
+        While SmartTouchDataReceived = False And (Date.UtcNow < TimeOut)
         End While
 
         'Check if Smart Touch Responded with Acknowledge
@@ -251,8 +255,8 @@ Public Class Form1
 
         'Wait 750 milliseconds, thread sleep before performing delay in code
         Threading.Thread.Sleep(750)
-        TimeOut = Convert.ToInt32(DateAndTime.Timer) + 5
-        While SmartTouchDataReceived = False And (DateAndTime.Timer < TimeOut)
+        TimeOut = Date.UtcNow.AddSeconds(5)
+        While SmartTouchDataReceived = False And (Date.UtcNow < TimeOut)
         End While
 
         'Check if Smart Touch is still functioning at this point
@@ -293,10 +297,10 @@ Public Class Form1
             'Wait for Smart Touch to Acknowledge the 4th Byte (Image Width MSB) Transfers
             If index = 4 Then
                 'Wait up to 5 seconds for the acknowledge
-                TimeOut = Convert.ToInt32(DateAndTime.Timer) + 5
+                TimeOut = Date.UtcNow.AddSeconds(5)
                 ' Only byte 4 waits for an acknowledge; the rest stream without one unless the
                 ' device reports an error.
-                While SmartTouchDataReceived = False And (DateAndTime.Timer < TimeOut)
+                While SmartTouchDataReceived = False And (Date.UtcNow < TimeOut)
                 End While
 
                 'Check if Smart Touch is still functioning at this point
@@ -340,8 +344,8 @@ Public Class Form1
 
         'Wait 750 milliseconds, thread sleep before performing delay in code
         Threading.Thread.Sleep(750)
-        TimeOut = Convert.ToInt32(DateAndTime.Timer) + 5
-        While SmartTouchDataReceived = False And (DateAndTime.Timer < TimeOut)
+        TimeOut = Date.UtcNow.AddSeconds(5)
+        While SmartTouchDataReceived = False And (Date.UtcNow < TimeOut)
         End While
 
         'Check if Smart Touch is still functioning at this point
@@ -382,8 +386,8 @@ Public Class Form1
 
         'Wait 750 milliseconds, thread sleep before performing delay in code
         Threading.Thread.Sleep(750)
-        TimeOut = Convert.ToInt32(DateAndTime.Timer) + 5
-        While SmartTouchDataReceived = False And (DateAndTime.Timer < TimeOut)
+        TimeOut = Date.UtcNow.AddSeconds(5)
+        While SmartTouchDataReceived = False And (Date.UtcNow < TimeOut)
         End While
 
         'Check if Smart Touch Responded with Confirmation Acknowledge
@@ -417,6 +421,7 @@ Error_Messaging:
 Cleanup_Code:
         Button_StartDownload.Enabled = True
         ProgressBar_Download.Value = 0
+        TestBitMap.Dispose()
     End Sub
 
     ''' <summary>
