@@ -71,7 +71,7 @@ Public Class Form1
         Dim TxBuf(0 To 2) As Byte
         Dim DisplayCOMPort As String
         Dim DisplayCOMPortFoundFlag As Boolean
-        Dim FTDIResult As String
+        Dim SearchFTDI As String
 
         'Close any previously open Smart Touch COM Port
         Try
@@ -99,7 +99,7 @@ Public Class Form1
         DisplayCOMPort = ""
 
         'Let's build our SearchFTDI variable
-        FTDIResult = String.Format( _
+        SearchFTDI = String.Format( _
           "VID_{0}.PID_{1}", "0403", "6001")
 
         'Get the key corresponding to FTDIBUS
@@ -118,7 +118,7 @@ Public Class Form1
         If Not IsNothing(Driver) Then
 
             'Let's create our regular expression object
-            Dim re As New System.Text.RegularExpressions.Regex(FTDIResult, _
+            Dim re As New System.Text.RegularExpressions.Regex(SearchFTDI, _
                System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
             'Loop through the SubKeys of Driver
