@@ -62,9 +62,6 @@ Public Class Form1
     Private Sub Button_StartDownload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_StartDownload.Click
         Dim COMPortList As List(Of String) = New List(Of String)
 
-        'Declare and create test bitmap
-        Dim TestBitMap As New Bitmap(310, 240, Imaging.PixelFormat.Format24bppRgb)
-
         Dim index As Integer
         Dim ErrorMessage As String = ""
         Dim TimeOut As Date
@@ -171,7 +168,6 @@ Public Class Form1
             Label_DownloadStatus.ForeColor = Color.White
             MsgBox("Cannot find " & DisplayName & "Touch USB Download Cable", MsgBoxStyle.Critical, "USB Cable Not Plugged In")
             Button_StartDownload.Enabled = True
-            TestBitMap.Dispose()
             Exit Sub
         End If
 
@@ -421,7 +417,6 @@ Error_Messaging:
 Cleanup_Code:
         Button_StartDownload.Enabled = True
         ProgressBar_Download.Value = 0
-        TestBitMap.Dispose()
     End Sub
 
     ''' <summary>
