@@ -551,13 +551,13 @@ Cleanup_Code:
 
                     'Demoted the 24 bit color down to 16 bit color and put result into an array
                     'Shift the Red byte right to 4 bits and stick into upper 4 bits of UInt16
-                    Red = CByte(aBitmap.GetPixel(XPos, YPos).R >> 4)
+                    Red = aBitmap.GetPixel(XPos, YPos).R >> 4
 
                     'Shift the Green byte right to 5 bits and stick into next 5 bits of UInt16
-                    Green = CByte(aBitmap.GetPixel(XPos, YPos).G >> 3)
+                    Green = aBitmap.GetPixel(XPos, YPos).G >> 3
 
                     'Shift the Blue byte right to 4 bits and stick into next 4 bits of UInt16
-                    Blue = CByte(aBitmap.GetPixel(XPos, YPos).B >> 4)
+                    Blue = aBitmap.GetPixel(XPos, YPos).B >> 4
 
                     'Concatonate all three demoted color values in to single UInt16 variable.
                     CompressedRGB565Data(IndexRGB565Data) = ((Red << 12) + (Green << 7) + (Blue << 3)) + 7
